@@ -77,11 +77,9 @@ Public Class CarePlanParticipant
         Me.cpcareplaneditor.DataBindings.Add("Topics", Me.CParticipantCarePlanListBindingSource, "topicval")
         Me.cpcareplaneditor.DataBindings.Add("Pamphlets", Me.CParticipantCarePlanListBindingSource, "Pamval")
         Me.cpcareplaneditor.DataBindings.Add("Referrals", Me.CParticipantCarePlanListBindingSource, "Refval")
-        ' Goal1 is display-only through this binding: DataSourceUpdateMode.Never means edits in
-        ' the editor are not written back to Gol1.
-        Me.cpcareplaneditor.DataBindings.Add("Goal1", Me.CParticipantCarePlanListBindingSource, "Gol1", False, DataSourceUpdateMode.Never)
-        Me.cpcareplaneditor.DataBindings.Add("Goal2", Me.CParticipantCarePlanListBindingSource, "Gol2")
-        Me.cpcareplaneditor.DataBindings.Add("Goal3", Me.CParticipantCarePlanListBindingSource, "Gol3")
+        Me.cpcareplaneditor.DataBindings.Add("Goal1", Me.CParticipantCarePlanListBindingSource, "Goal1")
+        Me.cpcareplaneditor.DataBindings.Add("Goal2", Me.CParticipantCarePlanListBindingSource, "Goal2")
+        Me.cpcareplaneditor.DataBindings.Add("Goal3", Me.CParticipantCarePlanListBindingSource, "Goal3")
         Me.NavigatorControl.DisplayMember = "FormattedDate"
         Me.NavigatorControl.ValueMember = "ID"
         If enableReadOnly Then
@@ -343,16 +341,16 @@ Public Class CarePlanParticipant
                 ucParticipantCarePlan.Name = oCarePlan.ID.ToString
                 ucParticipantCarePlan.Dock = DockStyle.Top
                 ucParticipantCarePlan.SubjectiveAuto = oCarePlan.SSystemSup
-                ucParticipantCarePlan.SubjectiveUser = oCarePlan.SUserSupplied
+                ucParticipantCarePlan.SubjectiveUser = oCarePlan.SSystemSupUser
                 ucParticipantCarePlan.ObjectiveAuto = oCarePlan.OSystemSup
-                ucParticipantCarePlan.ObjectiveUser = oCarePlan.OUserSupplied
+                ucParticipantCarePlan.ObjectiveUser = oCarePlan.OSystemSupUser
                 ucParticipantCarePlan.AssessmentAuto = oCarePlan.ASystemSup
-                ucParticipantCarePlan.AssessmentUser = oCarePlan.AUserSupplied
+                ucParticipantCarePlan.AssessmentUser = oCarePlan.ASystemSupUser
                 ucParticipantCarePlan.Plan = oCarePlan.PSystemSupUser
                 ucParticipantCarePlan.Topics = oCarePlan.topicval
                 ucParticipantCarePlan.Pamphlets = oCarePlan.Pamval
                 ucParticipantCarePlan.Referrals = oCarePlan.Refval
-                ucParticipantCarePlan.Goal1 = oCarePlan.Gol1
+                ucParticipantCarePlan.Goal1 = oCarePlan.Goal1
                 ucParticipantCarePlan.Goal2 = oCarePlan.Goal2
                 ucParticipantCarePlan.Goal3 = oCarePlan.Goal3
                 ucParticipantCarePlan.CounselingEducation = oCarePlan.CESystemSupUser
@@ -545,7 +543,8 @@ Public Class CarePlanParticipant
         Get
             ' Recomputed on every read. The result is Nothing when the list is empty.
             _currCarePlan = Nothing
-            If Not Me.CParticipantCarePlanListBindingSource Is Nothing Then
+            ' Mono can still hold the old position while a new list is bound; .NET never does.
+            If Not Me.CParticipantCarePlanListBindingSource Is Nothing AndAlso Me.CParticipantCarePlanListBindingSource.Position > -1 AndAlso Me.CParticipantCarePlanListBindingSource.Position < Me.CParticipantCarePlanListBindingSource.Count Then
                 If Not (Me.CParticipantCarePlanListBindingSource.Current Is Nothing) Then
                     _currCarePlan = CType(Me.CParticipantCarePlanListBindingSource.Current, cParticipantCarePlan)
                 End If
@@ -632,6 +631,9 @@ Public Class CarePlanParticipant
 
 
     Private Sub CParticipantCarePlanListBindingSource_PositionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CParticipantCarePlanListBindingSource.PositionChanged
+        ' Mono raises PositionChanged inside InitializeComponent, before the presenter is injected;
+        ' .NET does not. Likewise in bsParticipant_PositionChanged.
+        If _presenter Is Nothing Then Exit Sub
         Me.lblStaffMemberData.Text = ""
         lblBFPC.Visible = False
         If Me.CParticipantCarePlanListBindingSource.Position = 0 Then
@@ -676,6 +678,7 @@ Public Class CarePlanParticipant
 
 
     Private Sub bsParticipant_PositionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsParticipant.PositionChanged
+        If _presenter Is Nothing Then Exit Sub
         MakeReadOnlyControl(True)
         _navigating = True
         _presenter.ClearErrorMessages()

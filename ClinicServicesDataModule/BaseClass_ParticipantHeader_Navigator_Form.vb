@@ -158,7 +158,9 @@ Public MustInherit Class BaseClass_ParticipantHeader_Navigator_Form
         records.AddNew()
         ' Mono adds the record again that the AddingNew handler already added.
         If records.Count > count + 1 Then records.RemoveAt(records.Count - 1)
+        records.RaiseListChangedEvents = False
         records.AllowNew = allowNew
+        records.RaiseListChangedEvents = True
         _enableValidate = True
     End Sub
 

@@ -9,8 +9,8 @@ Public Class ShellForm
 
     Private ReadOnly pnlScreen As New Panel With {.Dock = DockStyle.Fill}
     Private ReadOnly tlsCommands As New ToolStrip
-    Friend ReadOnly txtMessages As New TextBox With {.Dock = DockStyle.Bottom, .Multiline = True, .ReadOnly = True, .Height = 70, .ForeColor = Color.DarkRed}
-    Friend ReadOnly lblOutput As New Label With {.Dock = DockStyle.Bottom, .Height = 40}
+    Public ReadOnly txtMessages As New TextBox With {.Dock = DockStyle.Bottom, .Multiline = True, .ReadOnly = True, .Height = 70, .ForeColor = Color.DarkRed}
+    Public ReadOnly lblOutput As New Label With {.Dock = DockStyle.Bottom, .Height = 40}
 
     <EventPublication("Save", PublicationScope.Global)>
     Public Event SaveCommand As EventHandler
@@ -29,16 +29,21 @@ Public Class ShellForm
     Public Sub New()
         Text = "Clinic Services"
         ClientSize = New Size(820, 640)
-        tlsCommands.Items.Add("&Save", Nothing, Sub() RaiseEvent SaveCommand(Me, System.EventArgs.Empty))
+        tlsCommands.Items.Add("&Save", Nothing, Sub() Save())
         tlsCommands.Items.Add("&Close", Nothing, Sub() Close())
         Controls.AddRange(New Control() {pnlScreen, lblOutput, txtMessages, tlsCommands})
+    End Sub
+
+    Public Sub Save()
+        RaiseEvent SaveCommand(Me, System.EventArgs.Empty)
     End Sub
 
     Public Sub ShowScreen(ByVal screen As Form)
         screen.FormBorderStyle = FormBorderStyle.None
         screen.Dock = DockStyle.Fill
         pnlScreen.Controls.Add(screen)
-        screen.Show()
+        ' Shown with the shell: on Mono a screen shown before its host never raises Shown.
+        AddHandler Shown, Sub() screen.Show()
     End Sub
 
     ''' <summary>

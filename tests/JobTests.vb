@@ -1,3 +1,4 @@
+Imports Microsoft.Practices.CompositeUI.EventBroker
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
 
 ''' <summary>
@@ -6,13 +7,217 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
 ''' </summary>
 Public Class JobTests
 
+    Private Shared ReadOnly Elena As New Guid("33333333-0000-0000-0000-000000000001")
+    Private Shared ReadOnly Carmen As New Guid("33333333-0000-0000-0000-000000000003")
+
+    ''' <summary>
+    ''' Elena's second plan made today by Linda, so Linda may edit it.
+    ''' </summary>
+    Private Shared Sub LindasPlanToday(ByVal family As cBenefitFamily)
+        Dim plan As cParticipantCarePlan = family.cParticipantList(0).cParticipantCarePlanList(1)
+        plan.InsertStfpID = Screen.Linda
+        plan.InsertDt = Date.Now
+    End Sub
+
     <Fact>
-    Public Sub OpenScreenShowsTheFirstParticipantsPlans()
+    Public Sub OpenScreenShowsTheFirstParticipantsPlansReadOnly()
         Using screen As New Screen()
+            Assert.Equal(Elena, screen.Plan.ParticipantID)
             Assert.Equal(2, screen.Plans.Count)
             Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)
             Assert.Equal("Linda Carter", screen.Text("lblStaffMemberData"))
-            Assert.False(CType(screen.Part("txtGoal1", screen.Editor), TextBox).Enabled AndAlso Not CType(screen.Part("txtGoal1", screen.Editor), TextBox).ReadOnly)
+            Assert.Equal("BF PC:    Gloria Reyes", screen.Text("lblBFPC"))
+            Assert.StartsWith("Elena Martinez", screen.Text("lblParticipant"))
+            Assert.True(CType(screen.Part("txtGoal1", screen.Editor), TextBox).ReadOnly)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MovingToTheNextParticipantShowsTheirPlans()
+        Using screen As New Screen()
+            CType(screen.Part("bngPrimary"), BindingNavigator).MoveNextItem.PerformClick()
+            Application.DoEvents()
+            Assert.StartsWith("Rosa Martinez", screen.Text("lblParticipant"))
+            Assert.Equal(screen.Participants.Current.ID, screen.Plan.ParticipantID)
+            Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)
+            Assert.Equal(screen.Presenter.GetUserNamebyguid(screen.Plan.InsertStfpID), screen.Text("lblStaffMemberData"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MovingBetweenPlansAllowsEditOnlyForTheAuthorInTheWindow()
+        Using screen As New Screen(prepare:=AddressOf LindasPlanToday)
+            Dim navigator As Object = screen.Part("baseNavigatorUserControl")
+            Assert.False(screen.Enabled("btnEdit", navigator))
+            screen.Navigate("btnNext")
+            Assert.Equal(1, screen.Plans.Position)
+            Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)
+            Assert.True(screen.Enabled("btnEdit", navigator))
+            Assert.True(screen.Enabled("btnDelete", navigator))
+            Assert.False(CType(screen.Part("lblBFPC"), Label).Visible)
+            CType(screen.Part("cboNavigator", navigator), ComboBox).SelectedIndex = 0
+            Application.DoEvents()
+            Assert.Equal(0, screen.Plans.Position)
+            Assert.False(screen.Enabled("btnEdit", navigator))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddingAPlanGeneratesItsNotesAndAsksForGoal1()
+        Using screen As New Screen()
+            screen.Navigate("btnAdd")
+            Assert.Equal(3, screen.Plans.Count)
+            Assert.True(screen.Plan.IsNew)
+            Assert.Equal(Screen.Linda, screen.Plan.InsertStfpID)
+            Assert.Equal(screen.Presenter.CreateObjective(screen.Plan.RecordedDt.DateTime), screen.Editor.ObjectiveAuto)
+            Assert.Contains("Participant Category: Pregnant", screen.Editor.ObjectiveAuto)
+            Assert.False(CType(screen.Part("txtGoal1", screen.Editor), TextBox).ReadOnly)
+            Assert.Equal("Goal 1 is required.", screen.Shell.txtMessages.Text)
+            Assert.False(screen.Enabled("cboNavigator", screen.Part("baseNavigatorUserControl")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditingAndTypingGoal1ClearsTheError()
+        Using screen As New Screen(prepare:=Sub(family)
+                                               LindasPlanToday(family)
+                                               family.cParticipantList(0).cParticipantCarePlanList(1).Goal1 = ""
+                                           End Sub)
+            screen.Navigate("btnNext")
+            screen.Navigate("btnEdit")
+            Assert.False(CType(screen.Part("txtGoal1", screen.Editor), TextBox).ReadOnly)
+            Assert.Equal("Goal 1 is required.", screen.Shell.txtMessages.Text)
+            screen.Type("Goal1", "Walk daily")
+            Assert.Equal("Walk daily", screen.Plan.Goal1)
+            Assert.Equal("", screen.Shell.txtMessages.Text)
+            Assert.True(screen.Enabled("cboNavigator", screen.Part("baseNavigatorUserControl")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavedPlanComesBackAfterARestart()
+        Using screen As New Screen()
+            screen.Navigate("btnAdd")
+            screen.Type("Goal1", "Drink water")
+            screen.Type("SubjectiveUser", "Feels well")
+            Dim id As Guid = screen.Plan.ID
+            screen.Shell.Save()
+            Assert.True(CType(screen.Part("txtGoal1", screen.Editor), TextBox).ReadOnly)
+            Assert.Equal("", screen.Shell.txtMessages.Text)
+            screen.Restart()
+            Dim saved As cParticipantCarePlan = screen.Plans.List.Cast(Of cParticipantCarePlan).Single(Function(p) p.ID = id)
+            Assert.Equal("Drink water", saved.Goal1)
+            Assert.Equal("Feels well", saved.SSystemSupUser)
+            Assert.Equal(Screen.Linda, saved.InsertStfpID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletedPlanIsGoneAfterSaveAndRestart()
+        Using screen As New Screen(prepare:=AddressOf LindasPlanToday)
+            screen.Navigate("btnNext")
+            Dim id As Guid = screen.Plan.ID
+            Screen.Answer(DialogResult.Yes, Sub() screen.Navigate("btnDelete"))
+            Assert.Equal(1, screen.Plans.Count)
+            Assert.Equal(id, screen.Participants.Current.cParticipantCarePlanDeletedList(0).ID)
+            screen.Shell.Save()
+            screen.Restart()
+            Assert.DoesNotContain(screen.Plans.List.Cast(Of cParticipantCarePlan), Function(p) p.ID = id)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateRegeneratesTheSystemTextAndKeepsTheUsers()
+        Using screen As New Screen()
+            Dim user As String = screen.Plan.SSystemSupUser
+            screen.Plan.SSystemSup = "old"
+            screen.Click("btnUpdate")
+            Assert.Equal(screen.Presenter.CreateSubjective(screen.Plan.RecordedDt.DateTime), screen.Plan.SSystemSup)
+            Assert.Equal(screen.Plan.SSystemSup, screen.Editor.SubjectiveAuto)
+            Assert.Equal(user, screen.Plan.SSystemSupUser)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintAsksToSaveFirstAndPublishesThePrintRequest()
+        Using screen As New Screen()
+            screen.Navigate("btnAdd")
+            screen.Type("Goal1", "Eat greens")
+            Screen.Answer(DialogResult.Yes, Sub() screen.Click("btnPrint"))
+            Assert.False(screen.Plan.IsNew)
+            Assert.Equal("Print care plan of Elena Martinez recorded " & Date.Today.ToString("MM/dd/yyyy"), screen.Shell.lblOutput.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyGoalsPublishesThePlanAndFamilyMember()
+        Using screen As New Screen(prepare:=AddressOf LindasPlanToday)
+            screen.Navigate("btnNext")
+            screen.Navigate("btnEdit")
+            screen.Click("llbCopyGoals")
+            Assert.Equal("Copy goals of Elena Martinez: " & screen.Plan.Goal1 & "; " & screen.Plan.Goal2 & "; " & screen.Plan.Goal3, screen.Shell.lblOutput.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpandedHistoryStacksEveryPlanNewestFirst()
+        Using screen As New Screen()
+            CType(screen.Part("chkExpandHistory"), CheckBox).Checked = True
+            Application.DoEvents()
+            Dim panel As Panel = CType(screen.Part("pnlView"), Panel)
+            Assert.Equal(5, panel.Controls.Count)
+            Dim newest As cParticipantCarePlan = screen.Plans.List.Cast(Of cParticipantCarePlan).OrderBy(Function(p) p.RecordedDt).Last
+            ' Docked at the top, the last added control stands first.
+            Assert.Equal("Record Date: Current", panel.Controls(4).Controls(0).Text)
+            Assert.Equal(newest.Goal1, CType(panel.Controls(3), Object).Goal1)
+            Assert.Equal(newest.SSystemSupUser, CType(panel.Controls(3), Object).SubjectiveUser)
+            Assert.False(screen.Enabled("btnUpdate"))
+            CType(screen.Part("chkExpandHistory"), CheckBox).Checked = False
+            Application.DoEvents()
+            Assert.Equal(1, panel.Controls.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ViewOnlyRoleCanNeitherChangeNorCopyGoals()
+        Using screen As New Screen(Screen.Mark, AddressOf LindasPlanToday)
+            screen.Navigate("btnNext")
+            Dim navigator As Object = screen.Part("baseNavigatorUserControl")
+            Assert.False(screen.Enabled("btnAdd", navigator))
+            Assert.False(screen.Enabled("btnEdit", navigator))
+            Assert.False(screen.Enabled("btnDelete", navigator))
+            Assert.False(screen.Enabled("llbCopyGoals"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosingLetsTheScreenPrepareToClose()
+        Dim screen As New Screen()
+        Dim view As Object = screen.View
+        screen.Dispose()
+        Assert.Null(screen.Part("bsCarePlan", view))
+    End Sub
+
+    ''' <summary>
+    ''' Publishes what another screen publishes when a participant's header data changes.
+    ''' </summary>
+    Public Class HeaderPublisher
+        <EventPublication("ShowOverAgeAndDeceased", PublicationScope.Global)>
+        Public Event Changed As EventHandler
+
+        Public Sub Publish()
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub HeaderIsRebindOnShowOverAgeAndDeceased()
+        Using screen As New Screen()
+            Dim publisher As New HeaderPublisher
+            screen.Presenter.WorkItem.Items.Add(publisher)
+            screen.Participants.Current.BirthDt = New Date(1990, 1, 2)
+            publisher.Publish()
+            Assert.Contains("01/02/1990", screen.Text("lblParticipant"))
         End Using
     End Sub
 

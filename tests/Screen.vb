@@ -118,13 +118,13 @@ Friend Class Screen
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Clicks a control of the screen, which must be enabled.
+    ''' </summary>
     Public Sub Click(ByVal name As String)
-        Dim target As Object = Part(name)
-        If TypeOf target Is LinkLabel Then
-            target.GetType().GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {New LinkLabelLinkClickedEventArgs(Nothing)})
-        Else
-            CType(target, Button).PerformClick()
-        End If
+        Dim target As Control = CType(Part(name), Control)
+        Assert.True(target.Enabled, name & " is disabled")
+        GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {EventArgs.Empty})
         Application.DoEvents()
     End Sub
 
@@ -134,12 +134,11 @@ Friend Class Screen
     Public Shared Sub Answer(ByVal answer As DialogResult, ByVal action As Action)
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
-                                   For Each form As Form In Application.OpenForms
-                                       If form.Modal Then
-                                           timer.Stop()
-                                           form.DialogResult = answer
-                                       End If
-                                   Next
+                                   Dim box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
+                                   If box IsNot Nothing Then
+                                       timer.Stop()
+                                       box.DialogResult = answer
+                                   End If
                                End Sub
         timer.Start()
         action()

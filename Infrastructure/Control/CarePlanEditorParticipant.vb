@@ -92,8 +92,7 @@ Namespace Control
 
         ''' <summary>
         ''' On user typing: raises the property's change event, then writes the property's bindings
-        ''' back to the data source at once. Bindings set to DataSourceUpdateMode.Never are left
-        ''' alone, so they stay display-only.
+        ''' back to the data source at once.
         ''' </summary>
         Private Sub Box_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
             If _setting Then Return
@@ -115,8 +114,10 @@ Namespace Control
                 Case "Goal3" : RaiseEvent Goal3Changed(Me, e)
             End Select
             For Each b As Binding In Me.DataBindings
-                If b.PropertyName = name AndAlso b.DataSourceUpdateMode <> DataSourceUpdateMode.Never Then
+                If b.PropertyName = name Then
                     b.WriteValue()
+                    ' Mono's BindingSource does not tell its listeners of the changed value itself.
+                    If TypeOf b.DataSource Is BindingSource Then CType(b.DataSource, BindingSource).ResetCurrentItem()
                 End If
             Next
             If name = "Goal1" Then OnTxtGoal1Changed(e)

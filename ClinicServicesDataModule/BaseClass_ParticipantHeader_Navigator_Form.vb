@@ -42,6 +42,7 @@ Public MustInherit Class BaseClass_ParticipantHeader_Navigator_Form
         participants.DataSource = GetType(cParticipant)
         bsParticipant = participants
 
+        AutoScaleMode = AutoScaleMode.Font
         bngPrimary.BindingSource = bsParticipant
         bngPrimary.Dock = DockStyle.Top
         pnlHeader.SetBounds(0, 28, 800, 48)

@@ -37,13 +37,13 @@ Public Class ClinicServicesDataModuleService
     ''' Writes the family; its plans are then saved ones and the deleted plans are gone.
     ''' </summary>
     Public Function SaveBenefitFamily() As Boolean Implements IClinicServicesDataModuleService.SaveBenefitFamily
-        _server.SaveBenefitFamily(_family)
         For Each participant As cParticipant In _family.cParticipantList
             participant.cParticipantCarePlanDeletedList.Clear()
             For Each plan As cParticipantCarePlan In participant.cParticipantCarePlanList
                 plan.IsNew = False
             Next
         Next
+        _server.SaveBenefitFamily(_family)
         Return True
     End Function
 

@@ -7,7 +7,7 @@ Imports TALMEBEX.ErrorMessageController.Interface.BusinessEntities
 Public Class ShellForm
     Inherits Form
 
-    Private ReadOnly pnlScreen As New Panel With {.Dock = DockStyle.Fill}
+    Private ReadOnly pnlScreen As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True}
     Private ReadOnly tlsCommands As New ToolStrip
     Public ReadOnly txtMessages As New TextBox With {.Dock = DockStyle.Bottom, .Multiline = True, .ReadOnly = True, .Height = 70, .ForeColor = Color.DarkRed}
     Public ReadOnly lblOutput As New Label With {.Dock = DockStyle.Bottom, .Height = 40}
@@ -28,7 +28,7 @@ Public Class ShellForm
 
     Public Sub New()
         Text = "Clinic Services"
-        ClientSize = New Size(820, 640)
+        ClientSize = New Size(1000, 720)
         tlsCommands.Items.Add("&Save", Nothing, Sub() Save())
         tlsCommands.Items.Add("&Close", Nothing, Sub() Close())
         Controls.AddRange(New Control() {pnlScreen, lblOutput, txtMessages, tlsCommands})
@@ -40,7 +40,6 @@ Public Class ShellForm
 
     Public Sub ShowScreen(ByVal screen As Form)
         screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
         pnlScreen.Controls.Add(screen)
         ' Shown with the shell: on Mono a screen shown before its host never raises Shown.
         AddHandler Shown, Sub() screen.Show()

@@ -169,8 +169,9 @@ Public Class JobTests
             Dim newest As cParticipantCarePlan = screen.Plans.List.Cast(Of cParticipantCarePlan).OrderBy(Function(p) p.RecordedDt).Last
             ' Docked at the top, the last added control stands first.
             Assert.Equal("Record Date: Current", panel.Controls(4).Controls(0).Text)
-            Assert.Equal(newest.Goal1, CType(panel.Controls(3), Object).Goal1)
-            Assert.Equal(newest.SSystemSupUser, CType(panel.Controls(3), Object).SubjectiveUser)
+            Dim editor As Object = panel.Controls(3)
+            Assert.Equal({newest.SSystemSupUser, newest.OSystemSupUser, newest.ASystemSupUser, newest.Goal1, newest.Goal2, newest.Goal3},
+                         {editor.SubjectiveUser, editor.ObjectiveUser, editor.AssessmentUser, editor.Goal1, editor.Goal2, editor.Goal3})
             Assert.False(screen.Enabled("btnUpdate"))
             CType(screen.Part("chkExpandHistory"), CheckBox).Checked = False
             Application.DoEvents()
@@ -219,6 +220,12 @@ Public Class JobTests
             publisher.Publish()
             Assert.Contains("01/02/1990", screen.Text("lblParticipant"))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PresenterNeedsEveryServiceItDependsOn()
+        Dim root As New Microsoft.Practices.CompositeUI.WorkItem
+        Assert.Throws(Of Microsoft.Practices.CompositeUI.ServiceMissingException)(Sub() root.Items.AddNew(Of TALMEBEX.CarePlanParticipant.CarePlanParticipantPresenter)())
     End Sub
 
 End Class

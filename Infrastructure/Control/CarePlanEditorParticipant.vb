@@ -74,6 +74,8 @@ Namespace Control
             box.ScrollBars = ScrollBars.Vertical
             box.Location = New Point(138, _top)
             box.Size = New Size(530, height)
+            ' Mono wraps the lines of a box made before its handle at the default width.
+            box.CreateControl()
             box.Tag = propertyName
             box.Name = "txt" & propertyName
             AddHandler box.TextChanged, AddressOf Box_TextChanged

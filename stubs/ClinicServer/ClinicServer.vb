@@ -158,18 +158,10 @@ Public Class ClinicServer
     End Function
 
     ''' <summary>
-    ''' Stores a copy of the family in place of the old one and writes the data file. In the
-    ''' stored copy the deleted plans are gone and every plan is a saved one.
+    ''' Stores a copy of the family in place of the old one and writes the data file.
     ''' </summary>
     Public Sub SaveBenefitFamily(ByVal family As cBenefitFamily) Implements IBenefitFamilyService.SaveBenefitFamily
-        Dim stored As cBenefitFamily = Copy(family)
-        For Each participant As cParticipant In stored.cParticipantList
-            participant.cParticipantCarePlanDeletedList.Clear()
-            For Each plan As cParticipantCarePlan In participant.cParticipantCarePlanList
-                plan.IsNew = False
-            Next
-        Next
-        _data.Families(_data.Families.FindIndex(Function(f) f.ID = family.ID)) = stored
+        _data.Families(_data.Families.FindIndex(Function(f) f.ID = family.ID)) = Copy(family)
         File.WriteAllText(_dataFile, JsonConvert.SerializeObject(_data, Formatting.Indented, _settings))
     End Sub
 

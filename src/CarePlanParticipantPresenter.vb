@@ -1080,7 +1080,7 @@ Public Class CarePlanParticipantPresenter
 
         If interviewchild IsNot Nothing AndAlso interviewchild.BFActionCd IsNot Nothing Then
             If Participant.IsBreastfeedingInfantOrChild(, interviewchild) Then
-                strobjective = strobjective & "Breastfeeding Status: " & _codeService.GetCodeDescription(CodeTables.BF_Action_Cd, Participant.CurrentInterviewChild.BFActionCd) & vbNewLine
+                strobjective = strobjective & "Breastfeeding Status: " & _codeService.GetCodeDescription(CodeTables.BF_Action_Cd, interviewchild.BFActionCd) & vbNewLine
             End If
         ElseIf Participant.IsBreastfeedingChild Then
             strobjective = strobjective & "Breastfeeding Status: " & "NA" & vbNewLine

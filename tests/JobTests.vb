@@ -45,6 +45,21 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub ParticipantWithoutPlansShowsNoneAndBack()
+        Using screen As New Screen(prepare:=Sub(family) family.cParticipantList(1).cParticipantCarePlanList.Clear())
+            Dim primary As BindingNavigator = CType(screen.Part("bngPrimary"), BindingNavigator)
+            primary.MoveNextItem.PerformClick()
+            Application.DoEvents()
+            Assert.Equal(0, screen.Plans.Count)
+            Assert.Equal("", screen.Editor.Goal1)
+            Assert.False(screen.Enabled("btnEdit", screen.Part("baseNavigatorUserControl")))
+            primary.MovePreviousItem.PerformClick()
+            Application.DoEvents()
+            Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MovingBetweenPlansAllowsEditOnlyForTheAuthorInTheWindow()
         Using screen As New Screen(prepare:=AddressOf LindasPlanToday)
             Dim navigator As Object = screen.Part("baseNavigatorUserControl")

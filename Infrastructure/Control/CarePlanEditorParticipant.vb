@@ -55,6 +55,18 @@ Namespace Control
             _editable = New TextBox() {txtSubjectiveUser, txtObjectiveUser, txtAssessmentUser, txtPlan, txtCounselingEducation, txtGoal1, txtGoal2, txtGoal3}
             Me.Height = _top + 4
             Me.ResumeLayout(False)
+            AddHandler DataBindings.CollectionChanged, AddressOf DataBindings_CollectionChanged
+        End Sub
+
+        ''' <summary>
+        ''' Blanks the boxes when the bindings are cleared, so that binding again to no record (which
+        ''' pushes nothing on Mono) leaves them empty.
+        ''' </summary>
+        Private Sub DataBindings_CollectionChanged(ByVal sender As Object, ByVal e As CollectionChangeEventArgs)
+            If e.Action <> CollectionChangeAction.Refresh Then Return
+            For Each box As TextBox In Controls.OfType(Of TextBox)()
+                SetBox(box, "")
+            Next
         End Sub
 
         ''' <summary>

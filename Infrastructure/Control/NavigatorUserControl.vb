@@ -162,7 +162,7 @@ Namespace Control
                 Dim text As Object = If(_displayMember = "", record, TypeDescriptor.GetProperties(record).Find(_displayMember, True).GetValue(record))
                 cboNavigator.Items.Add(If(text, String.Empty))
             Next
-            cboNavigator.SelectedIndex = _bindingSource.Position
+            cboNavigator.SelectedIndex = If(_bindingSource.Position < cboNavigator.Items.Count, _bindingSource.Position, -1)
             _syncing = False
         End Sub
 

@@ -138,8 +138,13 @@ Public MustInherit Class BaseClass_ParticipantHeader_Navigator_Form
     ''' </summary>
     Protected MustOverride Sub ParticipantHeaderCurrentChanged()
 
+    ''' <summary>
+    ''' Read-only, the user may move between participants and records; editing, not.
+    ''' </summary>
     Protected Overridable Sub MakeReadOnly(ByVal value As Boolean)
         _enableValidate = Not value
+        bngPrimary.EnableNavigation = value
+        baseNavigatorUserControl.EnableNavigation = value
     End Sub
 
     ''' <summary>
@@ -190,8 +195,14 @@ Public MustInherit Class BaseClass_ParticipantHeader_Navigator_Form
         OnEditItemClick()
     End Sub
 
+    ''' <summary>
+    ''' After a deletion the record now current is shown read-only, with its own rights.
+    ''' </summary>
     Private Sub baseNavigatorUserControl_DeleteItemClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles baseNavigatorUserControl.DeleteItemClick
-        DeleteItem()
+        If DeleteItem() Then
+            MakeReadOnly(True)
+            SetSecurity()
+        End If
     End Sub
 
     ''' <summary>

@@ -138,6 +138,12 @@ Public Class JobTests
             screen.Shell.Save()
             screen.Restart()
             Assert.DoesNotContain(screen.Plans.List.Cast(Of cParticipantCarePlan), Function(p) p.ID = id)
+            screen.Navigate("btnAdd")
+            Screen.Answer(DialogResult.Yes, Sub() screen.Navigate("btnDelete"))
+            Assert.Equal(1, screen.Plans.Count)
+            Assert.Empty(screen.Participants.Current.cParticipantCarePlanDeletedList)
+            Assert.True(CType(screen.Part("bngPrimary"), BindingNavigator).MoveNextItem.Enabled)
+            Assert.False(screen.Enabled("btnEdit", screen.Part("baseNavigatorUserControl")))
         End Using
     End Sub
 

@@ -38,6 +38,7 @@ Public Class JobTests
             CType(screen.Part("bngPrimary"), BindingNavigator).MoveNextItem.PerformClick()
             Application.DoEvents()
             Assert.StartsWith("Rosa Martinez", screen.Text("lblParticipant"))
+            Assert.Equal(screen.Plans.Count, CType(screen.Part("cboNavigator", screen.Part("baseNavigatorUserControl")), ComboBox).Items.Count)
             Assert.Equal(screen.Participants.Current.ID, screen.Plan.ParticipantID)
             Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)
             Assert.Equal(screen.Presenter.GetUserNamebyguid(screen.Plan.InsertStfpID), screen.Text("lblStaffMemberData"))

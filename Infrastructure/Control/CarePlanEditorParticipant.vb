@@ -7,20 +7,6 @@ Namespace Control
     Public Class CarePlanEditorParticipant
         Inherits UserControl
 
-        Public Event SubjectiveAutoChanged As EventHandler
-        Public Event SubjectiveUserChanged As EventHandler
-        Public Event ObjectiveAutoChanged As EventHandler
-        Public Event ObjectiveUserChanged As EventHandler
-        Public Event AssessmentAutoChanged As EventHandler
-        Public Event AssessmentUserChanged As EventHandler
-        Public Event PlanChanged As EventHandler
-        Public Event CounselingEducationChanged As EventHandler
-        Public Event TopicsChanged As EventHandler
-        Public Event PamphletsChanged As EventHandler
-        Public Event ReferralsChanged As EventHandler
-        Public Event Goal1Changed As EventHandler
-        Public Event Goal2Changed As EventHandler
-        Public Event Goal3Changed As EventHandler
         ''' <summary>Raised when the user changes the Goal 1 text.</summary>
         Public Event txtGoal1Changed As EventHandler
 
@@ -28,7 +14,7 @@ Namespace Control
         Private txtAssessmentAuto, txtAssessmentUser, txtPlan, txtCounselingEducation As TextBox
         Private txtTopics, txtPamphlets, txtReferrals, txtGoal1, txtGoal2, txtGoal3 As TextBox
         Private _editable As TextBox()
-        ' True while a property setter writes a box, so only user typing raises the change events.
+        ' True while a property setter writes a box, so only user typing is written back.
         Private _setting As Boolean
         Private _top As Integer = 4
 
@@ -105,28 +91,11 @@ Namespace Control
         End Sub
 
         ''' <summary>
-        ''' On user typing: raises the property's change event, then writes the property's bindings
-        ''' back to the data source at once.
+        ''' On user typing: writes the property's bindings back to the data source at once.
         ''' </summary>
         Private Sub Box_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
             If _setting Then Return
             Dim name As String = CStr(CType(sender, TextBox).Tag)
-            Select Case name
-                Case "SubjectiveAuto" : RaiseEvent SubjectiveAutoChanged(Me, e)
-                Case "SubjectiveUser" : RaiseEvent SubjectiveUserChanged(Me, e)
-                Case "ObjectiveAuto" : RaiseEvent ObjectiveAutoChanged(Me, e)
-                Case "ObjectiveUser" : RaiseEvent ObjectiveUserChanged(Me, e)
-                Case "AssessmentAuto" : RaiseEvent AssessmentAutoChanged(Me, e)
-                Case "AssessmentUser" : RaiseEvent AssessmentUserChanged(Me, e)
-                Case "Plan" : RaiseEvent PlanChanged(Me, e)
-                Case "CounselingEducation" : RaiseEvent CounselingEducationChanged(Me, e)
-                Case "Topics" : RaiseEvent TopicsChanged(Me, e)
-                Case "Pamphlets" : RaiseEvent PamphletsChanged(Me, e)
-                Case "Referrals" : RaiseEvent ReferralsChanged(Me, e)
-                Case "Goal1" : RaiseEvent Goal1Changed(Me, e)
-                Case "Goal2" : RaiseEvent Goal2Changed(Me, e)
-                Case "Goal3" : RaiseEvent Goal3Changed(Me, e)
-            End Select
             For Each b As Binding In Me.DataBindings
                 If b.PropertyName = name Then
                     b.WriteValue()

@@ -2,16 +2,12 @@ Namespace Control
 
     ''' <summary>
     ''' The participant navigator at the top of a screen: first, previous, next, last and the
-    ''' position, without add or delete. On a position change it resets the record navigator of
-    ''' the participant (MychildNavigator).
+    ''' position, without add or delete.
     ''' </summary>
     Public Class PrimaryBindingNavigator
         Inherits BindingNavigator
 
-        Private _mychildNavigator As NavigatorUserControl
         Private _enableNavigation As Boolean = True
-        ' The BindingSource whose PositionChanged is hooked.
-        Private _hooked As BindingSource
 
         Public Sub New()
             MyBase.New(True)
@@ -27,14 +23,8 @@ Namespace Control
             End If
         End Sub
 
-        Public Property MychildNavigator() As NavigatorUserControl
-            Get
-                Return _mychildNavigator
-            End Get
-            Set(ByVal value As NavigatorUserControl)
-                _mychildNavigator = value
-            End Set
-        End Property
+        ''' <summary>The record navigator of the current participant; it follows its own list.</summary>
+        Public Property MychildNavigator As NavigatorUserControl
 
         ''' <summary>Enables or disables the move items and the position box.</summary>
         Public Property EnableNavigation() As Boolean
@@ -49,24 +39,15 @@ Namespace Control
 
         ''' <summary>
         ''' The base enables the items from the position on every refresh, so they are disabled
-        ''' again here when navigation is off. A new BindingSource gets its PositionChanged hooked.
+        ''' again here when navigation is off.
         ''' </summary>
         Protected Overrides Sub RefreshItemsCore()
             MyBase.RefreshItemsCore()
-            If Me.BindingSource IsNot _hooked Then
-                If _hooked IsNot Nothing Then RemoveHandler _hooked.PositionChanged, AddressOf BindingSource_PositionChanged
-                _hooked = Me.BindingSource
-                If _hooked IsNot Nothing Then AddHandler _hooked.PositionChanged, AddressOf BindingSource_PositionChanged
-            End If
             If Not _enableNavigation Then
                 For Each item As ToolStripItem In New ToolStripItem() {MoveFirstItem, MovePreviousItem, MoveNextItem, MoveLastItem, PositionItem}
                     item.Enabled = False
                 Next
             End If
-        End Sub
-
-        Private Sub BindingSource_PositionChanged(ByVal sender As Object, ByVal e As EventArgs)
-            If _mychildNavigator IsNot Nothing Then _mychildNavigator.ResetCurrent()
         End Sub
 
     End Class

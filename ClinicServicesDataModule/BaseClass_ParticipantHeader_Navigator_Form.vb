@@ -41,6 +41,10 @@ Public MustInherit Class BaseClass_ParticipantHeader_Navigator_Form
         Dim participants As New BindingSource
         participants.DataSource = GetType(cParticipant)
         bsParticipant = participants
+        ' Mono keeps the record position when the next participant's records are bound, even past
+        ' their end; .NET starts them at the first record. Added before the derived screen binds
+        ' its records, this handler moves them to the first record before they are rebound.
+        AddHandler participants.CurrencyManager.CurrentChanged, AddressOf ParticipantMoving
 
         AutoScaleMode = AutoScaleMode.Font
         bngPrimary.BindingSource = bsParticipant
@@ -131,6 +135,11 @@ Public MustInherit Class BaseClass_ParticipantHeader_Navigator_Form
         DataModule.CurrentParticipant = CurrentParticipant
         BindParticipantData()
         ParticipantHeaderCurrentChanged()
+    End Sub
+
+    Private Sub ParticipantMoving(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim records As BindingSource = baseNavigatorUserControl.BindingSource
+        If records IsNot Nothing AndAlso records.Position > 0 Then records.Position = 0
     End Sub
 
     ''' <summary>

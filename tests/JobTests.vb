@@ -33,11 +33,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub MovingToTheNextParticipantShowsTheirPlans()
-        Using screen As New Screen()
+    Public Sub MovingToTheNextParticipantShowsTheirFirstPlan()
+        ' Rosa keeps one plan, so the second plan's position does not exist for her.
+        Using screen As New Screen(prepare:=Sub(family) family.cParticipantList(1).cParticipantCarePlanList.RemoveAt(1))
+            screen.Navigate("btnNext")
             CType(screen.Part("bngPrimary"), BindingNavigator).MoveNextItem.PerformClick()
             Application.DoEvents()
             Assert.StartsWith("Rosa Martinez", screen.Text("lblParticipant"))
+            Assert.Equal(0, screen.Plans.Position)
             Assert.Equal(screen.Plans.Count, CType(screen.Part("cboNavigator", screen.Part("baseNavigatorUserControl")), ComboBox).Items.Count)
             Assert.Equal(screen.Participants.Current.ID, screen.Plan.ParticipantID)
             Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)

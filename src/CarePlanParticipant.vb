@@ -666,6 +666,8 @@ Public Class CarePlanParticipant
             _currentitem = CurrentBoundItem
         Else
             _currentitem = Nothing
+            ' .NET also raises CurrentItemChanged when the list becomes empty; Mono does not.
+            DisplayCertificationCategory()
         End If
 
         ' Each plan can have a different author and age, so the bindings and the edit and delete

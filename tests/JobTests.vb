@@ -50,16 +50,37 @@ Public Class JobTests
 
     <Fact>
     Public Sub ParticipantWithoutPlansShowsNoneAndBack()
-        Using screen As New Screen(prepare:=Sub(family) family.cParticipantList(1).cParticipantCarePlanList.Clear())
+        ' Carmen and Sofia, a child, have no plans; Mateo, an infant between them, has one.
+        Using screen As New Screen(prepare:=Sub(family)
+                                               family.cParticipantList(2).cParticipantCarePlanList.Clear()
+                                               family.cParticipantList(4).cParticipantCarePlanList.Clear()
+                                           End Sub)
             Dim primary As BindingNavigator = CType(screen.Part("bngPrimary"), BindingNavigator)
-            primary.MoveNextItem.PerformClick()
-            Application.DoEvents()
-            Assert.Equal(0, screen.Plans.Count)
-            Assert.Equal("", screen.Editor.Goal1)
-            Assert.False(screen.Enabled("btnEdit", screen.Part("baseNavigatorUserControl")))
-            primary.MovePreviousItem.PerformClick()
-            Application.DoEvents()
+            Dim move As Action(Of ToolStripItem) = Sub(button)
+                                                       button.PerformClick()
+                                                       Application.DoEvents()
+                                                   End Sub
+            Dim showsNoPlan As Action = Sub()
+                                            Assert.Equal(0, screen.Plans.Count)
+                                            Assert.Equal("", screen.Editor.Goal1)
+                                            Assert.False(screen.Enabled("btnEdit", screen.Part("baseNavigatorUserControl")))
+                                            For Each label As String In {"lblmodifiedDate", "lblModifiedUser", "lblCertCategory", "lblCertCategoryData"}
+                                                Assert.Equal("", screen.Text(label))
+                                            Next
+                                        End Sub
+            move(primary.MoveNextItem)
+            move(primary.MoveNextItem)
+            showsNoPlan()
+            move(primary.MoveNextItem)
+            Assert.Equal("Infant", screen.Text("lblCertCategoryData"))
+            move(primary.MoveLastItem)
+            showsNoPlan()
+            move(primary.MovePreviousItem)
+            move(primary.MovePreviousItem)
+            showsNoPlan()
+            move(primary.MoveFirstItem)
             Assert.Equal(screen.Plan.Goal1, screen.Editor.Goal1)
+            Assert.Equal(screen.Plan.ModifiedUserName, screen.Text("lblModifiedUser"))
         End Using
     End Sub
 

@@ -379,7 +379,9 @@ Public Class CarePlanParticipant
                 If pnlView.Controls(iControlIndex).Name.Equals(cpcareplaneditor.Name) Then
                     iControlIndex += 1
                 End If
+                Dim historyControl As Control = pnlView.Controls(iControlIndex)
                 pnlView.Controls.RemoveAt(iControlIndex)
+                historyControl.Dispose()
             Loop
             cpcareplaneditor.Visible = True
             NavigatorControl.EnableNavigation = True

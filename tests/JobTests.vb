@@ -219,9 +219,11 @@ Public Class JobTests
             Assert.Equal({newest.SSystemSupUser, newest.OSystemSupUser, newest.ASystemSupUser, newest.Goal1, newest.Goal2, newest.Goal3},
                          {editor.SubjectiveUser, editor.ObjectiveUser, editor.AssessmentUser, editor.Goal1, editor.Goal2, editor.Goal3})
             Assert.False(screen.Enabled("btnUpdate"))
+            Dim history As Control() = panel.Controls.Cast(Of Control).Skip(1).ToArray
             CType(screen.Part("chkExpandHistory"), CheckBox).Checked = False
             Application.DoEvents()
             Assert.Equal(1, panel.Controls.Count)
+            Assert.All(history, Sub(c) Assert.True(c.IsDisposed))
         End Using
     End Sub
 

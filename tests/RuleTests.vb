@@ -3,7 +3,7 @@ Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Imports TALMEBEX.RiskController.Interface.BusinessEntities
 
 ''' <summary>
-''' The rules the screen's jobs rest on, through the presenter of the program as it starts.
+''' The rules the screen's tasks rest on, through the presenter of the program as it starts.
 ''' Expected texts are worked out by hand from the prepared family.
 ''' </summary>
 Public Class RuleTests

@@ -2,10 +2,10 @@ Imports Microsoft.Practices.CompositeUI.EventBroker
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
 
 ''' <summary>
-''' One test a job of the Care Plan - Participant screen (shared/JOBS.md), through the program
+''' One test for each task of the Care Plan - Participant screen, through the program
 ''' as it starts.
 ''' </summary>
-Public Class JobTests
+Public Class CarePlanParticipantTests
 
     Private Shared ReadOnly Elena As New Guid("33333333-0000-0000-0000-000000000001")
     Private Shared ReadOnly Carmen As New Guid("33333333-0000-0000-0000-000000000003")

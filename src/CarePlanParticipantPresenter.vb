@@ -528,9 +528,7 @@ Public Class CarePlanParticipantPresenter
         ' Select Case True: the first Case whose participant flag equals True runs and the
         ' rest are skipped. The order of the cases therefore sets precedence when more than
         ' one flag is set. When no flag is set, only the previous-goal text is returned.
-        Dim pregparticipant As Boolean = True
-
-        Select Case pregparticipant
+        Select Case True
             Case Is = Participant.IsPregnant
                 If Not Participant.CurrentInterviewPregnant Is Nothing Then
                     ' The BF interest line is written only when the interview recorded an
@@ -656,12 +654,12 @@ Public Class CarePlanParticipantPresenter
             ' DetermineCertificationFor11MonthOld returns True, the latest interview is read
             ' as a child interview and the child fields are listed instead of the infant ones.
             Case Is = Participant.IsInfant
-                Dim blnCorrectedAge As Boolean
+                Dim certifiedAsChild As Boolean
                 Dim infantinterview As InterviewEvaluation = Participant.GetLatestInterviewForInfant(recordeddt, True)
-                blnCorrectedAge = DetermineCertificationFor11MonthOld(recordeddt, False, Participant)
+                certifiedAsChild = DetermineCertificationFor11MonthOld(recordeddt, False, Participant)
                 If infantinterview IsNot Nothing Then
 
-                    If blnCorrectedAge = False Then
+                    If certifiedAsChild = False Then
                         ' The type check keeps infant fields from being read off any other
                         ' interview type.
                         If TypeOf infantinterview Is cInterviewInfant Then
@@ -771,9 +769,7 @@ Public Class CarePlanParticipantPresenter
     Public Function CreateObjective(ByVal recordeddt As DateTime) As String
         Dim strObjective As String = String.Empty
 
-        Dim pregparticipant As Boolean = True
-
-        Select Case pregparticipant
+        Select Case True
             Case Is = Participant.IsPregnant
                 strObjective = strObjective & "Participant Category: Pregnant" & vbNewLine
                 strObjective = strObjective & "Age: " & Participant.AgeInYears.ToString & " y" & vbNewLine
@@ -903,10 +899,10 @@ Public Class CarePlanParticipantPresenter
                 Dim infantinterview As InterviewEvaluation = Participant.GetLatestInterviewForInfant(recordeddt)
 
                 'compare the certifiaction date with the benefit's calculation date
-                Dim getold As Boolean
-                getold = DetermineCertificationFor11MonthOld(recordeddt, False, Participant)
+                Dim certifiedAsChild As Boolean
+                certifiedAsChild = DetermineCertificationFor11MonthOld(recordeddt, False, Participant)
 
-                If getold = False Then
+                If certifiedAsChild = False Then
                     strObjective = strObjective & "Age: " & Participant.AgeForInfant & vbNewLine
                     ' An empty GAAge means no corrected age is available, so "NA" is printed.
                     If Participant.GAAge = String.Empty Then
@@ -1146,10 +1142,10 @@ Public Class CarePlanParticipantPresenter
                     Dim hashAnthroID As New Hashtable
                     hashAnthroID.Add("AnthroID", curAnthro.ID)
 
-                    Dim getheightage As BMIAge = Participant.BMIAges.FindFirstInTheList(hashAnthroID)
-                    If getheightage IsNot Nothing Then
-                        If getheightage.Percentile IsNot Nothing Then
-                            strobjective = strobjective & "BMI for Age Percentile: " & System.Math.Round(CDec(getheightage.Percentile), 1).ToString & " Percentile" & vbNewLine
+                    Dim getbmiage As BMIAge = Participant.BMIAges.FindFirstInTheList(hashAnthroID)
+                    If getbmiage IsNot Nothing Then
+                        If getbmiage.Percentile IsNot Nothing Then
+                            strobjective = strobjective & "BMI for Age Percentile: " & System.Math.Round(CDec(getbmiage.Percentile), 1).ToString & " Percentile" & vbNewLine
                         End If
 
                     End If
@@ -1254,9 +1250,7 @@ Public Class CarePlanParticipantPresenter
             Next
         End If
 
-        Dim pregparticipant As Boolean = True
-
-        Select Case pregparticipant
+        Select Case True
             Case Is = Participant.IsPregnant
                 If Not Participant.CurrentInterviewPregnant Is Nothing Then
                     ' An interview risk adds a line only when its PRC_ID resolves to a known
@@ -1265,9 +1259,9 @@ Public Class CarePlanParticipantPresenter
                     ' pregnant case also adds a bare "Cd - Name" line when both are empty; the
                     ' other cases skip such risks.
                     For Each pregIntRisk As cPregnantInterviewRisk In Participant.CurrentInterviewPregnant.cPregnantInterviewRiskList
-                        Dim htTHHD As New Hashtable()
-                        htTHHD.Add("ID", pregIntRisk.PRC_ID)
-                        Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htTHHD)
+                        Dim htRiskCodeID As New Hashtable()
+                        htRiskCodeID.Add("ID", pregIntRisk.PRC_ID)
+                        Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htRiskCodeID)
                         If partRiskCode IsNot Nothing AndAlso strRiskCd.Contains(partRiskCode.ParticipantRiskCd) Then
                             If Not String.IsNullOrEmpty(pregIntRisk.RiskList) Then
                                 ' strval records which assigned codes already have an
@@ -1290,9 +1284,9 @@ Public Class CarePlanParticipantPresenter
                 If Not Participant.CurrentInterviewPPBF Is Nothing Then
                     For Each ppbfInterRisk As cPPBFInterviewRisk In Participant.CurrentInterviewPPBF.cPPBFInterviewRiskList
                         If Not String.IsNullOrEmpty(ppbfInterRisk.RiskCd) Or Not String.IsNullOrEmpty(ppbfInterRisk.RiskList) Then
-                            Dim htTHHD As New Hashtable()
-                            htTHHD.Add("ID", ppbfInterRisk.PRC_ID)
-                            Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htTHHD)
+                            Dim htRiskCodeID As New Hashtable()
+                            htRiskCodeID.Add("ID", ppbfInterRisk.PRC_ID)
+                            Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htRiskCodeID)
                             If partRiskCode IsNot Nothing AndAlso strRiskCd.Contains(partRiskCode.ParticipantRiskCd) Then
                                 If Not String.IsNullOrEmpty(ppbfInterRisk.RiskList) Then
                                     strval &= partRiskCode.ParticipantRiskCd & " "
@@ -1315,20 +1309,20 @@ Public Class CarePlanParticipantPresenter
                 ' Same infant/child split as in CreateSubjective and CreateObjective, decided
                 ' as of recordeddt.
                 Dim infantinterview As InterviewEvaluation = Participant.GetLatestInterviewForInfant(recordeddt)
-                Dim getold As Boolean
-                getold = DetermineCertificationFor11MonthOld(recordeddt, False, Participant)
+                Dim certifiedAsChild As Boolean
+                certifiedAsChild = DetermineCertificationFor11MonthOld(recordeddt, False, Participant)
 
                 If infantinterview IsNot Nothing Then
-                    If getold = False Then
+                    If certifiedAsChild = False Then
                         If TypeOf infantinterview Is cInterviewInfant Then
                             Dim ctinterviewinfant As cInterviewInfant = CType(infantinterview, cInterviewInfant)
 
                             If ctinterviewinfant IsNot Nothing Then
                                 For Each infantInterRisk As cInfantInterviewRisk In ctinterviewinfant.cInfantInterviewRiskList
                                     If Not String.IsNullOrEmpty(infantInterRisk.RiskCd) Or Not String.IsNullOrEmpty(infantInterRisk.RiskList) Then
-                                        Dim htTHHD As New Hashtable()
-                                        htTHHD.Add("ID", infantInterRisk.PRC_ID)
-                                        Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htTHHD)
+                                        Dim htRiskCodeID As New Hashtable()
+                                        htRiskCodeID.Add("ID", infantInterRisk.PRC_ID)
+                                        Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htRiskCodeID)
                                         If partRiskCode IsNot Nothing AndAlso strRiskCd.Contains(partRiskCode.ParticipantRiskCd) Then
                                             If Not String.IsNullOrEmpty(infantInterRisk.RiskList) Then
                                                 strval &= partRiskCode.ParticipantRiskCd & " "
@@ -1357,9 +1351,9 @@ Public Class CarePlanParticipantPresenter
                                 For Each childInterRisk As cChildInterviewRisk In ctchildinterview.cChildInterviewRiskList
 
                                     If Not String.IsNullOrEmpty(childInterRisk.RiskCd) Or Not String.IsNullOrEmpty(childInterRisk.RiskList) Then
-                                        Dim htTHHD As New Hashtable()
-                                        htTHHD.Add("ID", childInterRisk.PRC_ID)
-                                        Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htTHHD)
+                                        Dim htRiskCodeID As New Hashtable()
+                                        htRiskCodeID.Add("ID", childInterRisk.PRC_ID)
+                                        Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htRiskCodeID)
                                         If partRiskCode IsNot Nothing AndAlso strRiskCd.Contains(partRiskCode.ParticipantRiskCd) Then
                                             If Not String.IsNullOrEmpty(childInterRisk.RiskList) Then
                                                 strval &= partRiskCode.ParticipantRiskCd & " "
@@ -1382,9 +1376,9 @@ Public Class CarePlanParticipantPresenter
                 If Not Participant.CurrentInterviewChild Is Nothing Then
                     For Each childInterRisk As cChildInterviewRisk In Participant.CurrentInterviewChild.cChildInterviewRiskList
                         If Not String.IsNullOrEmpty(childInterRisk.RiskCd) Or Not String.IsNullOrEmpty(childInterRisk.RiskList) Then
-                            Dim htTHHD As New Hashtable()
-                            htTHHD.Add("ID", childInterRisk.PRC_ID)
-                            Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htTHHD)
+                            Dim htRiskCodeID As New Hashtable()
+                            htRiskCodeID.Add("ID", childInterRisk.PRC_ID)
+                            Dim partRiskCode As cParticipantRiskCode = RiskData.FindFirstInTheList(htRiskCodeID)
                             If partRiskCode IsNot Nothing AndAlso strRiskCd.Contains(partRiskCode.ParticipantRiskCd) Then
                                 If Not String.IsNullOrEmpty(childInterRisk.RiskList) Then
                                     strval &= partRiskCode.ParticipantRiskCd & " "
@@ -1413,16 +1407,16 @@ Public Class CarePlanParticipantPresenter
             For Each risk As cRiskDet In Participant.CurrentRiskHeader.cRiskDetList
                 If strval.Contains(risk.ParticipantRiskCd) Then
                     Dim currisk As cRiskDet = risk
-                    Dim risxode As cParticipantRiskCodePriority = Me.GetParticipantRiskCodePriority(GetRisk.Find(Function(p) p.ParticipantRiskCd.Equals(currisk.ParticipantRiskCd)), curParticipantType)
-                    If risxode IsNot Nothing Then
-                        If risxode.HighRiskIn = True Then
+                    Dim riskPriority As cParticipantRiskCodePriority = Me.GetParticipantRiskCodePriority(GetRisk.Find(Function(p) p.ParticipantRiskCd.Equals(currisk.ParticipantRiskCd)), curParticipantType)
+                    If riskPriority IsNot Nothing Then
+                        If riskPriority.HighRiskIn = True Then
                             ' The first line starting with the code is taken, its CRLF
                             ' stripped, " (HR)" appended, and the line re-added at the end.
                             ' Position does not matter because dataVal is sorted afterwards.
                             Dim matchedRisk As String = dataVal.Find(Function(p) p.StartsWith(currisk.ParticipantRiskCd))
-                            Dim modifygood As String = matchedRisk.Replace(vbCrLf, "") & " (HR)" & vbCrLf
+                            Dim highRiskLine As String = matchedRisk.Replace(vbCrLf, "") & " (HR)" & vbCrLf
                             dataVal.Remove(matchedRisk)
-                            dataVal.Add(modifygood)
+                            dataVal.Add(highRiskLine)
                         End If
                     End If
                 Else

@@ -331,18 +331,14 @@ Public Class CarePlanParticipantPresenter
 
     Public Function GetUserName() As String
 
-        Dim strusername As String = String.Empty
-        strusername = _loginService.GetUserName(_loginService.GetStfpID())
-        Return strusername
+        Return _loginService.GetUserName(_loginService.GetStfpID())
 
     End Function
 
 
     Public Function GetUserNamebyguid(ByVal id As Guid) As String
 
-        Dim strusername As String = String.Empty
-        strusername = _loginService.GetUserName(id)
-        Return strusername
+        Return _loginService.GetUserName(id)
 
     End Function
 
@@ -363,12 +359,9 @@ Public Class CarePlanParticipantPresenter
     ''' listed twice in the entry appears twice.
     ''' </summary>
     Private Function CompileNutritionEducationData(ByVal completedNtrEd As cCompletedNtrEd) As String
-        Dim strTopicData As String = String.Empty
-
         _nutritionEdTopics = NutritionEducationTopics
 
         Dim sortedTopics As New ClientList(Of EducationTopic)
-        Dim educationTopicList As New List(Of String)
         Dim CounselingPoint As New StringBuilder
 
         Dim topicAdded As Boolean
@@ -431,9 +424,7 @@ Public Class CarePlanParticipantPresenter
         Next
 
 
-        strTopicData = CounselingPoint.ToString
-
-        Return strTopicData
+        Return CounselingPoint.ToString
     End Function
 
 #End Region
@@ -800,13 +791,13 @@ Public Class CarePlanParticipantPresenter
 
                 If Not Participant.CurrentAnthro Is Nothing AndAlso AnthroIsStillValid(Participant.CurrentAnthro) Then
                     If Participant.CurrentAnthro.HeightInches.HasValue Then
-                        strObjective = strObjective & "Height: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(False, CType(Participant.CurrentAnthro.HeightInches.ToString, Decimal), False) & " inches Measurement Date: " & _
+                        strObjective = strObjective & "Height: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(False, Participant.CurrentAnthro.HeightInches.Value, False) & " inches Measurement Date: " & _
                                     Participant.CurrentAnthro.CollectedDt.Value.Date.ToString("MM/dd/yyyy") & vbNewLine
 
                     End If
 
                     If Participant.CurrentAnthro.WeightLBS.HasValue Then
-                        strObjective = strObjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, CType(Participant.CurrentAnthro.WeightLBS.ToString, Decimal), False) & " lbs Measurement Date: " & _
+                        strObjective = strObjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, Participant.CurrentAnthro.WeightLBS.Value, False) & " lbs Measurement Date: " & _
                                         Participant.CurrentAnthro.CollectedDt.Value.Date.ToString("MM/dd/yyyy") & vbNewLine
                     End If
                 End If
@@ -855,7 +846,7 @@ Public Class CarePlanParticipantPresenter
 
                 If Not Participant.CurrentAnthro Is Nothing AndAlso AnthroIsStillValid(Participant.CurrentAnthro) Then
                     If Participant.CurrentAnthro.WeightLBS.HasValue Then
-                        strObjective = strObjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, CType(Participant.CurrentAnthro.WeightLBS.ToString, Decimal), False) & " lbs Measurement Date: " & _
+                        strObjective = strObjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, Participant.CurrentAnthro.WeightLBS.Value, False) & " lbs Measurement Date: " & _
                                         Participant.CurrentAnthro.RecordedDtString & vbNewLine
                     End If
 
@@ -864,8 +855,7 @@ Public Class CarePlanParticipantPresenter
                     strObjective = strObjective & "Weight Gained: " & Participant.WeightGainInLBsPP.Value.ToString("##0") & " lbs" & vbNewLine
                 End If
 
-                Dim cpreg As New cPregnancy
-                cpreg = Participant.LatestPregnancyRecord
+                Dim cpreg As cPregnancy = Participant.LatestPregnancyRecord
                 Dim WeeksPostpartum, MonthsPostpartum As Integer
                 If cpreg IsNot Nothing Then
                     If cpreg.ActualDeliveryDt.HasValue Then
@@ -941,12 +931,12 @@ Public Class CarePlanParticipantPresenter
 
                     If Participant.CurrentAnthro IsNot Nothing Then
                         If Participant.CurrentAnthro.HeightInches.HasValue Then
-                            strObjective = strObjective & "Length: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(False, CType(Participant.CurrentAnthro.HeightInches.ToString, Decimal), True) & " inches Measurement Date: " & _
+                            strObjective = strObjective & "Length: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(False, Participant.CurrentAnthro.HeightInches.Value, True) & " inches Measurement Date: " & _
                                         Participant.CurrentAnthro.CollectedDt.Value.Date.ToString("MM/dd/yyyy") & vbNewLine
                         End If
 
                         If Participant.CurrentAnthro.WeightLBS.HasValue Then
-                            strObjective = strObjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, CType(Participant.CurrentAnthro.WeightLBS.ToString, Decimal), True) & " lbs/Oz Measurement Date: " & _
+                            strObjective = strObjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, Participant.CurrentAnthro.WeightLBS.Value, True) & " lbs/Oz Measurement Date: " & _
                                             Participant.CurrentAnthro.CollectedDt.Value.Date.ToString("MM/dd/yyyy") & vbNewLine
                         End If
                     End If
@@ -1105,12 +1095,12 @@ Public Class CarePlanParticipantPresenter
             Participant.Childweighttforstature.SortList("CollectedDt", System.ComponentModel.ListSortDirection.Descending)
 
             If Participant.CurrentAnthro.HeightInches.HasValue Then
-                strobjective = strobjective & "Height: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(False, CType(Participant.CurrentAnthro.HeightInches.ToString, Decimal), False) & " inches Measurement Date: " & _
+                strobjective = strobjective & "Height: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(False, Participant.CurrentAnthro.HeightInches.Value, False) & " inches Measurement Date: " & _
                                 Participant.CurrentAnthro.CollectedDt.Value.Date.ToString("MM/dd/yyyy") & vbNewLine
             End If
 
             If Participant.CurrentAnthro.WeightLBS.HasValue Then
-                strobjective = strobjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, CType(Participant.CurrentAnthro.WeightLBS.ToString, Decimal), False) & " Lbs Measurement Date: " & _
+                strobjective = strobjective & "Weight: " & Participant.CurrentAnthro.ConvertDecimaltoFraction(True, Participant.CurrentAnthro.WeightLBS.Value, False) & " Lbs Measurement Date: " & _
                                 Participant.CurrentAnthro.CollectedDt.Value.Date.ToString("MM/dd/yyyy") & vbNewLine
             End If
 
@@ -1239,8 +1229,7 @@ Public Class CarePlanParticipantPresenter
             For Each risk As cRiskDet In Participant.CurrentRiskHeader.cRiskDetList
                 ' Membership is a Contains test on the joined string; a code already collected
                 ' is not processed again.
-                If strRiskCd.Contains(risk.ParticipantRiskCd) Then
-                Else
+                If Not strRiskCd.Contains(risk.ParticipantRiskCd) Then
                     strRiskCd &= risk.ParticipantRiskCd & " "
                     If String.IsNullOrEmpty(risk.Name) Then
                         Dim riskcode As cParticipantRiskCode = FindParticipantRiskCode(risk.ParticipantRiskCd, RiskData)
@@ -1275,7 +1264,6 @@ Public Class CarePlanParticipantPresenter
                                 strval &= partRiskCode.ParticipantRiskCd & " "
                                 dataVal.Add(partRiskCode.ParticipantRiskCd & " - " & partRiskCode.Name & vbCrLf)
                             End If
-                        Else
                         End If
                     Next
                 End If
@@ -1295,8 +1283,6 @@ Public Class CarePlanParticipantPresenter
                                     strval &= partRiskCode.ParticipantRiskCd & " "
                                     dataVal.Add(partRiskCode.ParticipantRiskCd & " - " & partRiskCode.Name & ": " & Me.GetRiskValue(partRiskCode.ParticipantRiskCd, ppbfInterRisk.RiskCd) & vbCrLf)
                                 End If
-                            Else
-
                             End If
 
                         End If
@@ -1596,7 +1582,7 @@ Public Class CarePlanParticipantPresenter
             End If
         Next
 
-        If strtopics.Trim.ToString = String.Empty Then
+        If strtopics.Trim = String.Empty Then
             strtopics = String.Empty
         End If
 
@@ -1614,7 +1600,6 @@ Public Class CarePlanParticipantPresenter
     ''' </summary>
     Public Function CreatePamphlets() As String
         Dim cNutritionEduTopic As ClientList(Of EducationTopic) = New ClientList(Of EducationTopic)
-        Dim strPamphlet As String = String.Empty
         Dim sbPamphlet As New System.Text.StringBuilder
 
         For Each completedNtrEd As cCompletedNtrEd In Participant.cCompletedNtrEdList
@@ -1640,7 +1625,6 @@ Public Class CarePlanParticipantPresenter
             End If
         Next
 
-        Dim getpamphletbybarcode As String = String.Empty
         Dim sortAndUnduplicatedData As List(Of String) = New List(Of String)
         Dim strPamphletinformation As String = String.Empty
         Dim inc As Integer
@@ -1658,9 +1642,7 @@ Public Class CarePlanParticipantPresenter
             sbPamphlet.Append(sortAndUnduplicatedData.Item(inc) & Environment.NewLine)
         Next
 
-        strPamphlet = sbPamphlet.ToString
-
-        Return strPamphlet
+        Return sbPamphlet.ToString
     End Function
 #End Region
 
@@ -1672,10 +1654,7 @@ Public Class CarePlanParticipantPresenter
     ''' </summary>
     Public Sub ClearErrorMessages()
 
-        Dim ErrMessages As ClientList(Of cErrorMessage)
-        ErrMessages = New ClientList(Of cErrorMessage)
-
-        ErrMessages.Clear()
+        Dim ErrMessages As New ClientList(Of cErrorMessage)
 
 
         If _strErrorMsg IsNot Nothing Then
@@ -1735,7 +1714,6 @@ Public Class CarePlanParticipantPresenter
     ''' up in that cached list.
     ''' </summary>
     Private Function OrganizationName(ByVal value As Guid) As String
-        Dim stringOrganizationName As String = String.Empty
         If OrgList Is Nothing Then
             OrgList = _orgService.GetOrganizations(True)
         End If
@@ -1757,7 +1735,6 @@ Public Class CarePlanParticipantPresenter
     ''' </summary>
     Public Function Validate(ByVal item As cParticipantCarePlan, ByVal Navigating As Boolean) As Boolean
         If Navigating = False Then
-            Dim strErrorMessages As String = String.Empty
             Dim SysMsg As IErrorMessageService = Me.WorkItem.Services.Get(Of IErrorMessageService)(True)
 
             Dim errors As ClientList(Of cErrorMessage)
@@ -1825,8 +1802,7 @@ Public Class CarePlanParticipantPresenter
     ''' on the data module first, so it is in place when the event is raised.
     ''' </summary>
     Public Sub LoadCopyGoalsPopup()
-        Dim copygoals As New cParticipantCarePlan
-        copygoals = Me.View.CurrentBoundItem
+        Dim copygoals As cParticipantCarePlan = Me.View.CurrentBoundItem
         _dataModule.CurrentFamilyMember = Participant.FamilyMember()
         RaiseEvent CopyGoalsPopup(Me, New EventArgs(Of cParticipantCarePlan)(copygoals))
 

@@ -29,7 +29,7 @@ Public Class CarePlanParticipant
     Private _extBase As WICExtender = New WICExtender
     Private _isLoading As Boolean = True
     Private _navigating As Boolean
-    Private _chk As DateTime
+    Private _ownPlanDate As DateTime
     Private _currPart As cParticipant
     Private _currCarePlan As cParticipantCarePlan
     Private _navigtorCtlUpdating As Boolean = False
@@ -173,7 +173,7 @@ Public Class CarePlanParticipant
         Me.NavigatorControl.EnableNavigation = True
         If CurrentBoundItem IsNot Nothing Then
             If CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-                _chk = CurrentBoundItem.RecordedDt.Date
+                _ownPlanDate = CurrentBoundItem.RecordedDt.Date
             End If
             Me.lblStaffMemberData.Text = _presenter.GetUserNamebyguid(CurrentBoundItem.InsertStfpID)
         End If
@@ -194,7 +194,7 @@ Public Class CarePlanParticipant
         If Not CurrentBoundItem Is Nothing Then
             Me.lblStaffMemberData.Text = _presenter.GetUserNamebyguid(CurrentBoundItem.InsertStfpID)
             If CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-                _chk = CurrentBoundItem.RecordedDt.Date
+                _ownPlanDate = CurrentBoundItem.RecordedDt.Date
             End If
         End If
 
@@ -262,15 +262,12 @@ Public Class CarePlanParticipant
                     ' pamphlets and referrals are regenerated, using the plan's own recorded date.
                     ' User-entered text is left as is.
                     Dim recordedDate As DateTimeOffset = CurrentBoundItem.RecordedDt
-                    If .RecordedDt = recordedDate Then
-                        Dim id As Guid = CurrentBoundItem.ID
-                        .SSystemSup = _presenter.CreateSubjective(recordedDate.DateTime)
-                        .OSystemSup = _presenter.CreateObjective(recordedDate.DateTime)
-                        .ASystemSup = _presenter.CreateAssessment(recordedDate.DateTime)
-                        .topicval = _presenter.CreateTopics()
-                        .Pamval = _presenter.CreatePamphlets()
-                        .Refval = _presenter.CreateReferrals()
-                    End If
+                    .SSystemSup = _presenter.CreateSubjective(recordedDate.DateTime)
+                    .OSystemSup = _presenter.CreateObjective(recordedDate.DateTime)
+                    .ASystemSup = _presenter.CreateAssessment(recordedDate.DateTime)
+                    .topicval = _presenter.CreateTopics()
+                    .Pamval = _presenter.CreatePamphlets()
+                    .Refval = _presenter.CreateReferrals()
 
                 End With
 
@@ -368,8 +365,6 @@ Public Class CarePlanParticipant
             NavigatorControl.Refresh()
 
         Else
-            SortedCarePlan.AddRange(CurrentBoundParticipant.cParticipantCarePlanList)
-            SortedCarePlan.SortList("RecordedDt", System.ComponentModel.ListSortDirection.Descending)
             NavigatorControl.Refresh()
             ' Removes every history control and keeps only cpcareplaneditor. The index restarts at
             ' 0 on each pass and steps to 1 when the editor is first, so the loop ends when the
@@ -410,7 +405,7 @@ Public Class CarePlanParticipant
             If CurrentBoundItem IsNot Nothing Then
                 Me.lblStaffMemberData.Text = _presenter.GetUserNamebyguid(CurrentBoundItem.InsertStfpID)
                 If CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-                    _chk = CurrentBoundItem.RecordedDt.Date
+                    _ownPlanDate = CurrentBoundItem.RecordedDt.Date
                 End If
             End If
 
@@ -429,15 +424,15 @@ Public Class CarePlanParticipant
         ' Cleared before Validate so it checks the plan as being edited. The navigation and link
         ' controls are then enabled only if the plan is valid.
         _navigating = False
-        Dim bc As Boolean = _presenter.Validate(CurrentBoundItem, _navigating)
+        Dim isValid As Boolean = _presenter.Validate(CurrentBoundItem, _navigating)
 
-        Me.bngPrimary.EnableNavigation = bc
-        Me.NavigatorControl.EnableNavigation = bc
+        Me.bngPrimary.EnableNavigation = isValid
+        Me.NavigatorControl.EnableNavigation = isValid
         Me.NavigatorControl.NavigatorDeleteIsEnabled = True
 
-        Me.chkExpandHistory.Enabled = bc
-        Me.btnPrint.Enabled = bc
-        Me.llbCopyGoals.Enabled = bc
+        Me.chkExpandHistory.Enabled = isValid
+        Me.btnPrint.Enabled = isValid
+        Me.llbCopyGoals.Enabled = isValid
         Me.cpcareplaneditor.Focus()
         Me.cpcareplaneditor.SetFocusSubjective()
     End Sub
@@ -477,7 +472,7 @@ Public Class CarePlanParticipant
         If CurrentBoundItem IsNot Nothing Then
             Me.lblStaffMemberData.Text = _presenter.GetUserNamebyguid(CurrentBoundItem.InsertStfpID)
             If CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-                _chk = CurrentBoundItem.RecordedDt.Date
+                _ownPlanDate = CurrentBoundItem.RecordedDt.Date
             End If
         End If
     End Sub
@@ -514,7 +509,7 @@ Public Class CarePlanParticipant
             _currentitem = CurrentBoundItem
 
             If CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-                _chk = CurrentBoundItem.RecordedDt.Date
+                _ownPlanDate = CurrentBoundItem.RecordedDt.Date
             End If
 
             Me.lblStaffMemberData.Text = _presenter.GetUserNamebyguid(CurrentBoundItem.InsertStfpID)
@@ -571,8 +566,7 @@ Public Class CarePlanParticipant
     ''' </summary>
     Private Sub CParticipantCarePlanListBindingSource_AddingNew(ByVal sender As System.Object, ByVal e As System.ComponentModel.AddingNewEventArgs) Handles CParticipantCarePlanListBindingSource.AddingNew
         _navigating = True
-        Dim cpc As New cParticipantCarePlan
-        cpc = _presenter.CreateCarePlan
+        Dim cpc As cParticipantCarePlan = _presenter.CreateCarePlan
         cpc.InsertStfpID = _presenter.GetUserId()
         CType(Me.bsParticipant.Current, cParticipant).cParticipantCarePlanList.Add(cpc)
         e.NewObject = cpc
@@ -614,14 +608,14 @@ Public Class CarePlanParticipant
         ' Validates the new plan in edit mode. Navigation, print, history and copy goals stay
         ' disabled until it passes, and on failure focus goes to the Subjective field.
         _navigating = False
-        Dim bc As Boolean = _presenter.Validate(CType(e.NewObject, cParticipantCarePlan), _navigating)
-        Me.NavigatorControl.EnableNavigation = bc
+        Dim isValid As Boolean = _presenter.Validate(CType(e.NewObject, cParticipantCarePlan), _navigating)
+        Me.NavigatorControl.EnableNavigation = isValid
         Me.NavigatorControl.NavigatorDeleteIsEnabled = True
-        Me.bngPrimary.EnableNavigation = bc
-        Me.chkExpandHistory.Enabled = bc
-        Me.btnPrint.Enabled = bc
-        Me.llbCopyGoals.Enabled = bc
-        If (bc) Then
+        Me.bngPrimary.EnableNavigation = isValid
+        Me.chkExpandHistory.Enabled = isValid
+        Me.btnPrint.Enabled = isValid
+        Me.llbCopyGoals.Enabled = isValid
+        If (isValid) Then
             btnPrint.Focus()
         Else
             Me.cpcareplaneditor.Focus()
@@ -639,21 +633,19 @@ Public Class CarePlanParticipant
         Me.lblStaffMemberData.Text = ""
         lblBFPC.Visible = False
         If Me.CParticipantCarePlanListBindingSource.Position = 0 Then
-            If Me.CParticipantCarePlanListBindingSource.Position = 0 Then
-                If Not _presenter.Data Is Nothing Then
-                    If _presenter.Data.BFPC_ID.HasValue Then
-                        If Not _presenter.Data.BFPC_ID.Value = Guid.Empty Then
-                            Dim objBFPC As TALMEBEX.BFPCController.Interface.BusinessEntities.cBFPCReadOnly = _presenter.GetBFPC(_presenter.Data.BFPC_ID.Value)
+            If Not _presenter.Data Is Nothing Then
+                If _presenter.Data.BFPC_ID.HasValue Then
+                    If Not _presenter.Data.BFPC_ID.Value = Guid.Empty Then
+                        Dim objBFPC As TALMEBEX.BFPCController.Interface.BusinessEntities.cBFPCReadOnly = _presenter.GetBFPC(_presenter.Data.BFPC_ID.Value)
 
-                            If Not objBFPC Is Nothing Then
-                                Me.lblBFPC.Visible = True
-                                Me.lblBFPC.Text = "BF PC:    " & objBFPC.FirstName & " " & objBFPC.LastName
-                            Else
-                                Me.lblBFPC.Visible = False
-                            End If
+                        If Not objBFPC Is Nothing Then
+                            Me.lblBFPC.Visible = True
+                            Me.lblBFPC.Text = "BF PC:    " & objBFPC.FirstName & " " & objBFPC.LastName
                         Else
                             Me.lblBFPC.Visible = False
                         End If
+                    Else
+                        Me.lblBFPC.Visible = False
                     End If
                 End If
             End If
@@ -720,15 +712,15 @@ Public Class CarePlanParticipant
                     ctl = cpcareplaneditor.ActiveControl
                 End If
 
-                Dim bc As Boolean = _presenter.Validate(CurrentBoundItem, _navigating)
+                Dim isValid As Boolean = _presenter.Validate(CurrentBoundItem, _navigating)
                 _navigtorCtlUpdating = True
-                Me.bngPrimary.EnableNavigation = bc
-                Me.NavigatorControl.EnableNavigation = bc
+                Me.bngPrimary.EnableNavigation = isValid
+                Me.NavigatorControl.EnableNavigation = isValid
                 Me.NavigatorControl.NavigatorDeleteIsEnabled = True
-                Me.chkExpandHistory.Enabled = bc
+                Me.chkExpandHistory.Enabled = isValid
                 _navigtorCtlUpdating = False
-                Me.btnPrint.Enabled = bc
-                Me.llbCopyGoals.Enabled = bc
+                Me.btnPrint.Enabled = isValid
+                Me.llbCopyGoals.Enabled = isValid
                 If Not ctl Is Nothing Then
                     Me.cpcareplaneditor.Focus()
                     ctl.Focus()
@@ -738,7 +730,7 @@ Public Class CarePlanParticipant
 
         _navigtorCtlUpdating = True
         If Not CurrentBoundItem Is Nothing AndAlso CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-            _chk = CurrentBoundItem.RecordedDt.Date
+            _ownPlanDate = CurrentBoundItem.RecordedDt.Date
         End If
         _navigtorCtlUpdating = False
 
@@ -747,7 +739,7 @@ Public Class CarePlanParticipant
     Private Sub CParticipantCarePlanListBindingSource_CurrentItemChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CParticipantCarePlanListBindingSource.CurrentItemChanged
         _navigtorCtlUpdating = True
         If Not CurrentBoundItem Is Nothing AndAlso CurrentBoundItem.InsertStfpID = _presenter.GetUserId() Then
-            _chk = CurrentBoundItem.RecordedDt.Date
+            _ownPlanDate = CurrentBoundItem.RecordedDt.Date
         End If
         _navigtorCtlUpdating = False
         DisplayCertificationCategory()
